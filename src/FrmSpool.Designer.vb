@@ -1,0 +1,156 @@
+Partial Class FrmSpool
+    Inherits System.Windows.Forms.Form
+
+#Region " Codice generato da Progettazione Windows Form  "
+
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Richiesto da Progettazione Windows Form
+    Private components As System.ComponentModel.IContainer
+
+    'NOTA: la procedura che segue è richiesta da Progettazione Windows Form
+    'Può essere modificata in Progettazione Windows Form.
+    'Non modificarla nell'editor del codice.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container
+        Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(FrmSpool))
+        Me.Tim_Spool = New System.Windows.Forms.Timer(Me.components)
+        Me.Lista = New System.Windows.Forms.ListView
+        Me.Col_01 = New System.Windows.Forms.ColumnHeader
+        Me.Col_02 = New System.Windows.Forms.ColumnHeader
+        Me.Col_03 = New System.Windows.Forms.ColumnHeader
+        Me.Col_04 = New System.Windows.Forms.ColumnHeader
+        Me.Col_05 = New System.Windows.Forms.ColumnHeader
+        Me.pDoc = New System.Drawing.Printing.PrintDocument
+        Me.NotifyIcon1 = New System.Windows.Forms.NotifyIcon(Me.components)
+        Me.C_Menu = New System.Windows.Forms.ContextMenu
+        Me.C_Menu_Visualizza = New System.Windows.Forms.MenuItem
+        Me.C_Menu_Info = New System.Windows.Forms.MenuItem
+        Me.TextBox1 = New System.Windows.Forms.TextBox
+        Me.TextBox2 = New System.Windows.Forms.TextBox
+        Me.MenuItem1 = New System.Windows.Forms.MenuItem
+        Me.SuspendLayout()
+        '
+        'Tim_Spool
+        '
+        Me.Tim_Spool.Interval = 8000
+        '
+        'Lista
+        '
+        Me.Lista.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.Lista.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.Col_01, Me.Col_02, Me.Col_03, Me.Col_04, Me.Col_05})
+        Me.Lista.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Lista.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.Lista.GridLines = True
+        Me.Lista.Location = New System.Drawing.Point(0, 0)
+        Me.Lista.Name = "Lista"
+        Me.Lista.Size = New System.Drawing.Size(728, 344)
+        Me.Lista.TabIndex = 0
+        Me.Lista.View = System.Windows.Forms.View.Details
+        '
+        'Col_01
+        '
+        Me.Col_01.Text = "Id"
+        Me.Col_01.Width = 56
+        '
+        'Col_02
+        '
+        Me.Col_02.Text = "Stampante"
+        Me.Col_02.Width = 207
+        '
+        'Col_03
+        '
+        Me.Col_03.Text = "Utente"
+        Me.Col_03.Width = 134
+        '
+        'Col_04
+        '
+        Me.Col_04.Text = "Data Ora"
+        Me.Col_04.Width = 242
+        '
+        'Col_05
+        '
+        Me.Col_05.Text = "Copie"
+        '
+        'NotifyIcon1
+        '
+        Me.NotifyIcon1.ContextMenu = Me.C_Menu
+        Me.NotifyIcon1.Icon = CType(resources.GetObject("NotifyIcon1.Icon"), System.Drawing.Icon)
+        Me.NotifyIcon1.Text = "Monitor Stampe"
+        Me.NotifyIcon1.Visible = True
+        '
+        'C_Menu
+        '
+        Me.C_Menu.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.C_Menu_Visualizza, Me.C_Menu_Info, Me.MenuItem1})
+        '
+        'C_Menu_Visualizza
+        '
+        Me.C_Menu_Visualizza.Index = 0
+        Me.C_Menu_Visualizza.Text = "Mostra Spool"
+        '
+        'C_Menu_Info
+        '
+        Me.C_Menu_Info.Index = 1
+        Me.C_Menu_Info.Text = "Info"
+        '
+        'TextBox1
+        '
+        Me.TextBox1.Location = New System.Drawing.Point(336, 368)
+        Me.TextBox1.Name = "TextBox1"
+        Me.TextBox1.TabIndex = 1
+        Me.TextBox1.Text = "0.5"
+        '
+        'TextBox2
+        '
+        Me.TextBox2.Location = New System.Drawing.Point(448, 368)
+        Me.TextBox2.Name = "TextBox2"
+        Me.TextBox2.TabIndex = 2
+        Me.TextBox2.Text = "0.5"
+        '
+        'MenuItem1
+        '
+        Me.MenuItem1.Index = 2
+        Me.MenuItem1.Text = "Chiudi"
+        '
+        'FrmSpool
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(728, 341)
+        Me.Controls.Add(Me.TextBox2)
+        Me.Controls.Add(Me.TextBox1)
+        Me.Controls.Add(Me.Lista)
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "FrmSpool"
+        Me.Opacity = 0
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Spool di stampa"
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents Tim_Spool As System.Windows.Forms.Timer
+    Friend WithEvents Lista As System.Windows.Forms.ListView
+    Friend WithEvents Col_01 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents Col_02 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents Col_03 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents Col_04 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents Col_05 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents pDoc As System.Drawing.Printing.PrintDocument
+    Friend WithEvents NotifyIcon1 As System.Windows.Forms.NotifyIcon
+    Friend WithEvents C_Menu As System.Windows.Forms.ContextMenu
+    Friend WithEvents C_Menu_Visualizza As System.Windows.Forms.MenuItem
+    Friend WithEvents C_Menu_Info As System.Windows.Forms.MenuItem
+    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
+    Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
+
+#End Region
+
+End Class
