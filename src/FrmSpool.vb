@@ -49,6 +49,9 @@ Public Class FrmSpool
             ' whatever Class_Var already holds.
             var.Db_Path = Application.StartupPath
         End If
+        ' The print-job database and its table are made, or their missing columns added.
+        Funz_Db.Test_Database_OleDb(var.Db_Path, "db_stampe.mdb", "<DB_PASSWORD>")
+        Funz_Db.Test_Tabelle_OleDb_Stp(var.Db_Stampe)
         ' The timer starts only after the paths are set, so the first tick already sees the
         ' configured connection strings.
         Me.Tim_Spool.Enabled = True
