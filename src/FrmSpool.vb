@@ -167,6 +167,8 @@ Public Class FrmSpool
             NessunProcessoVelriTec = True
         End Try
         If NessunProcessoVelriTec = True Then
+            ' The tray icon is removed first: left to its finalizer, it stalls or breaks the end.
+            NotifyIcon1.Dispose()
             End
         End If
     End Sub
@@ -258,6 +260,8 @@ Public Class FrmSpool
     ''' The Chiudi menu item ends the process outright, bypassing the cancelled Closing handler.
     ''' </summary>
     Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
+        ' As in the tick, the tray icon is removed before the end.
+        NotifyIcon1.Dispose()
         End
     End Sub
 End Class
