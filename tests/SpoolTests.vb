@@ -1,0 +1,119 @@
+Imports System.IO
+
+''' <summary>
+''' The tick, through a started FrmSpool, with the VelriTec stand-in running and the printer
+''' stand-in's queue PDF (stubs/standins.sh printer) writing each printed page into PDF_OUT.
+''' </summary>
+Public Class SpoolTests
+
+    Private Shared ReadOnly Pdfs As String = If(Environment.GetEnvironmentVariable("PDF_OUT"), "/var/spool/cups-pdf/out")
+
+    Private Shared Function Page(ByVal colour As Color) As String
+        Dim image As String = Path.GetTempFileName() & ".png"
+        Using bmp As New Bitmap(210, 297)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.Clear(colour)
+            End Using
+            bmp.Save(image, Imaging.ImageFormat.Png)
+        End Using
+        Return image
+    End Function
+
+    Private Shared Function QueueEmpty() As Boolean
+        Using lpstat As Process = Process.Start(New ProcessStartInfo("lpstat", "-o PDF") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim jobs As String = lpstat.StandardOutput.ReadToEnd()
+            lpstat.WaitForExit()
+            Return jobs.Trim() = ""
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub Tick_ListsPendingPageZeroRows_NewestFirst()
+        Dim spool As FrmSpool = Started()
+        StartVelriTec()
+        Try
+            Dim conn As String = spool.var.Db_Stampe
+            Dim first As Integer = Row("Nessuna", 1, "0", "", 0).Rec_Add(conn, True, Nothing)
+            Dim later As Integer = Row("Nessuna", 1, "0", "", 1).Rec_Add(conn, True, Nothing)
+            Dim done As db_stampe = Row("Nessuna", 1, "0", "", 0)
+            done.Stampa_Stato = "C"
+            done.Rec_Add(conn, False, Nothing)
+            Dim newest As db_stampe = Row("Nessuna", 2, "3", "", 0)
+            newest.Stampa_Data = "20261231235907"
+            Dim last As Integer = newest.Rec_Add(conn, True, Nothing)
+
+            Tick(spool)
+
+            Assert.Equal({CStr(last), CStr(first)}, spool.Lista.Items.Cast(Of ListViewItem).Select(Function(item) item.Text))
+            Assert.Equal({CStr(last), "Nessuna", "mario", "31/12/2026 - 23:59:07", "3"},
+                         spool.Lista.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(column) column.Text))
+            Assert.Equal("C", New db_stampe(conn, later, Nothing).Stampa_Stato)
+        Finally
+            StopVelriTec()
+            spool.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Tick_PrintsOneBatch_EachPageCopiesTimes_MarksItDone()
+        Dim spool As FrmSpool = Started()
+        StartVelriTec()
+        Dim before As Integer = Directory.GetFiles(Pdfs).Length
+        Try
+            Dim conn As String = spool.var.Db_Stampe
+            Dim rows As Integer() = {Row("PDF", 1, "2", Page(Color.Red), 0).Rec_Add(conn, True, Nothing),
+                                     Row("PDF", 1, "2", Page(Color.Blue), 1).Rec_Add(conn, True, Nothing),
+                                     Row("PDF", 2, "2", Page(Color.Red), 0).Rec_Add(conn, True, Nothing),
+                                     Row("PDF", 1, "2", Page(Color.Red), 0).Rec_Add(conn, True, Nothing)}
+
+            Tick(spool)
+
+            Assert.Equal({"C", "C", "A", "A"}, rows.Select(Function(id) New db_stampe(conn, id, Nothing).Stampa_Stato))
+            Dim waited As Integer = 0
+            Do Until QueueEmpty() OrElse waited > 600
+                Threading.Thread.Sleep(100)
+                waited += 1
+            Loop
+            Assert.Equal(before + 4, Directory.GetFiles(Pdfs).Length)
+        Finally
+            StopVelriTec()
+            spool.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PrintPage_DrawsImage210x297mm_ShiftedByMargins()
+        Dim spool As New FrmSpool
+        spool.var.Stampa_Testo = Page(Color.Red)
+        spool.TextBox1.Text = "10"
+        spool.TextBox2.Text = "20"
+        ' At 25.4 dpi one pixel is one millimetre.
+        Using sheet As New Bitmap(300, 400)
+            sheet.SetResolution(25.4, 25.4)
+            Using g As Graphics = Graphics.FromImage(sheet)
+                Dim args As New Printing.PrintPageEventArgs(g, New Rectangle(0, 0, 300, 400), New Rectangle(0, 0, 300, 400), New Printing.PageSettings())
+                GetType(FrmSpool).GetMethod("pDoc_PrintPage", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(spool, {spool.pDoc, args})
+                Assert.False(args.HasMorePages)
+            End Using
+            Assert.Equal(Color.Red.ToArgb(), sheet.GetPixel(1, 1).ToArgb())
+            Assert.Equal(Color.Red.ToArgb(), sheet.GetPixel(197, 274).ToArgb())
+            Assert.Equal(0, sheet.GetPixel(203, 150).A)
+            Assert.Equal(0, sheet.GetPixel(100, 280).A)
+        End Using
+        spool.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub WithoutVelriTec_ProgramEndsAfterFirstTick()
+        File.WriteAllText(Folder & "/tempo_stampa.inav", "500" & vbLf)
+        File.WriteAllText(Folder & "/pathdb.inav", NewFolder() & vbLf)
+        Try
+            Assert.Empty(Process.GetProcessesByName("VelriTec"))
+            Assert.True(EndsByItself("MonitorStampe.exe"))
+        Finally
+            File.Delete(Folder & "/tempo_stampa.inav")
+            File.Delete(Folder & "/pathdb.inav")
+        End Try
+    End Sub
+
+End Class
