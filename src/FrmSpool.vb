@@ -159,9 +159,13 @@ Public Class FrmSpool
             Dim i As Integer
             For i = 0 To APs.Length - 1
                 'test app name
-                If APs(i).ProcessName = "VelriTec" Then
-                    NessunProcessoVelriTec = False
-                End If
+                Try
+                    If APs(i).ProcessName = "VelriTec" Then
+                        NessunProcessoVelriTec = False
+                    End If
+                Catch ex As InvalidOperationException
+                    ' A process that ended since the list was taken has no name and is skipped.
+                End Try
             Next
         Catch ex As Exception
             NessunProcessoVelriTec = True
