@@ -104,13 +104,17 @@ Public Class SpoolTests
     End Sub
 
     <Fact>
-    Public Sub WithoutVelriTec_ProgramEndsAfterFirstTick()
-        File.WriteAllText(Folder & "/tempo_stampa.inav", "500" & vbLf)
+    Public Sub Program_RunsWhileVelriTecRuns_EndsAtTickWithout()
+        File.WriteAllText(Folder & "/tempo_stampa.inav", "300" & vbLf)
         File.WriteAllText(Folder & "/pathdb.inav", NewFolder() & vbLf)
+        StartVelriTec()
+        ' Meanwhile other processes come and go, as the printer's do.
+        Dim others As Process = Process.Start("bash", "-c ""for i in $(seq 100000); do /bin/true; done""")
         Try
-            Assert.Empty(Process.GetProcessesByName("VelriTec"))
-            Assert.True(EndsByItself("MonitorStampe.exe"))
+            Assert.True(EndsByItself("MonitorStampe.exe", untilVelriTecStops:=True))
         Finally
+            others.Kill()
+            StopVelriTec()
             File.Delete(Folder & "/tempo_stampa.inav")
             File.Delete(Folder & "/pathdb.inav")
         End Try

@@ -57,11 +57,16 @@ Module Support
 
     ''' <summary>
     ''' Starts the program's executable, or this test program, with its icon docked in a tray
-    ''' (Debian's trayer), and waits for it to end by itself.
+    ''' (Debian's trayer), and waits for it to end by itself; or, while VelriTec runs, first sees
+    ''' it run on for some ticks and then stops VelriTec.
     ''' </summary>
-    Public Function EndsByItself(ByVal exe As String) As Boolean
+    Public Function EndsByItself(ByVal exe As String, Optional ByVal untilVelriTecStops As Boolean = False) As Boolean
         Using tray As Process = Process.Start("trayer"), program As Process = Process.Start("mono", Folder & "/" & exe)
             Try
+                If untilVelriTecStops Then
+                    If program.WaitForExit(5000) Then Return False
+                    StopVelriTec()
+                End If
                 If program.WaitForExit(30000) Then Return program.ExitCode = 0
                 program.Kill()
                 Return False
