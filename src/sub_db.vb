@@ -77,9 +77,9 @@ Public Class sub_db
         End Try
     End Sub
     Public Shared Sub Rec_Mod(ByVal conn As String, ByVal Campi As ArrayList, ByVal Valori As ArrayList, ByVal tabella As String, ByVal id As Integer, ByVal ogg_ole As OleDbconnection)
+        Dim chiusura As Boolean = False
         Try
             Dim i As Integer
-            Dim chiusura As Boolean = False
             Dim scrivilo As OleDbCommand
             Dim sql As StringBuilder
 
@@ -101,6 +101,7 @@ Public Class sub_db
                     Try
                         adapter.Update(ds, tabella)
                     Catch ex As Exception
+                        Throw
                     End Try
                 End If
             Else
@@ -117,17 +118,18 @@ Public Class sub_db
 
             If chiusura = True Then ogg_ole.Close()
         Catch myException As System.Exception
-
+            If chiusura = True Then ogg_ole.Close()
+            MsgBox("Errore - Rec_Mod, premere ok, segnalare anomalie")
         End Try
     End Sub
     Public Shared Function Rec_Find(ByVal conn As String, ByVal Campi As ArrayList, ByVal tabella As String, ByVal id As Integer, ByVal ogg_ole As OleDbconnection) As ArrayList
+        Dim chiusura As Boolean = False
+        Dim leggi As OleDbDataReader = Nothing
         Try
             Dim i As Integer
 
             Dim risultato As New ArrayList
-            Dim chiusura As Boolean = False
             Dim leggilo As OleDBCommand
-            Dim leggi As OleDbDataReader
             If IsNothing(ogg_ole) Then
                 ogg_ole = New OleDbConnection(conn)
                 ogg_ole.Open()
@@ -145,15 +147,20 @@ Public Class sub_db
             If chiusura = True Then ogg_ole.Close()
             Rec_Find = risultato
         Catch myException As System.Exception
+            ' What the failed read holds open is closed, so the file is not left locked.
+            If Not IsNothing(leggi) Then leggi.Close()
+            If chiusura = True Then ogg_ole.Close()
+            MsgBox("Errore - Rec_Find, premere ok, segnalare anomalie")
+            Rec_Find = New ArrayList
         End Try
     End Function
     Public Shared Function Rec_FindFirst(ByVal conn As String, ByVal Campi As ArrayList, ByVal tabella As String, ByVal filtro As String, ByVal ogg_ole As OleDbconnection) As ArrayList
+        Dim chiusura As Boolean = False
+        Dim leggi As OleDbDataReader = Nothing
         Try
             Dim i As Integer
             Dim risultato As New ArrayList
-            Dim chiusura As Boolean = False
             Dim leggilo As OleDBCommand
-            Dim leggi As OleDbDataReader
             If IsNothing(ogg_ole) Then
                 ogg_ole = New OleDbConnection(conn)
                 ogg_ole.Open()
@@ -171,6 +178,11 @@ Public Class sub_db
             If chiusura = True Then ogg_ole.Close()
             Rec_FindFirst = risultato
         Catch myException As System.Exception
+            ' What the failed read holds open is closed, so the file is not left locked.
+            If Not IsNothing(leggi) Then leggi.Close()
+            If chiusura = True Then ogg_ole.Close()
+            MsgBox("Errore - Rec_FindFirst, premere ok, segnalare anomalie")
+            Rec_FindFirst = New ArrayList
         End Try
     End Function
     Public Shared Sub Rec_Delete(ByVal conn As String, ByVal tabella As String, ByVal id As Integer, ByVal ogg_ole As OleDbconnection)

@@ -39,13 +39,20 @@ Public Class DataTests
     End Sub
 
     <Fact>
-    Public Sub TestTabelle_AddsColumnsMissingFromExistingTable()
+    Public Sub OlderTable_FailuresShown_ThenTestTabelleAddsMissingColumns()
         Dim folder As String = NewFolder()
         Using older As New SqliteConnection("Data Source=" & folder & "/db_stampe.mdb")
             older.Open()
-            Call New SqliteCommand("CREATE TABLE db_stampe (id INTEGER PRIMARY KEY, Nome_Stampante NVARCHAR(100)); INSERT INTO db_stampe VALUES (4, 'PDF')", older).ExecuteNonQuery()
+            Call New SqliteCommand("CREATE TABLE db_stampe (id INTEGER PRIMARY KEY, Nome_Stampante NVARCHAR(100)); INSERT INTO db_stampe VALUES (4, 'PDF');" &
+                                   "CREATE TABLE db_aspetto (id INTEGER, nome TEXT); INSERT INTO db_aspetto VALUES (1, 'a')", older).ExecuteNonQuery()
         End Using
         Dim conn As String = Funz_Db.ConnectionString_OleDb(folder, "db_stampe.mdb", "")
+        ' Columns that the table lacks, and a table without a key, fail; each failure is shown.
+        Assert.Equal(1, Messages(Sub() Assert.Equal("", New db_stampe(conn, 4, Nothing).Nome_Stampante)))
+        Assert.Equal(1, Messages(Sub() Assert.Equal(0, New db_stampe(conn, "WHERE id = 4", Nothing).Id)))
+        Assert.Equal(1, Messages(Sub() sub_db.Rec_Mod(conn, New ArrayList From {"id", "nome_pc"}, New ArrayList From {4, "pc"}, "db_stampe", 4, Nothing)))
+        Assert.Equal(1, Messages(Sub() sub_db.Rec_Mod(conn, New ArrayList From {"nome"}, New ArrayList From {"b"}, "db_aspetto", 1, Nothing)))
+
         Funz_Db.Test_Tabelle_OleDb_Stp(conn)
         Dim kept As New db_stampe(conn, 4, Nothing)
         Assert.Equal("PDF", kept.Nome_Stampante)

@@ -76,6 +76,23 @@ Module Support
         End Using
     End Function
 
+    ''' <summary>
+    ''' Runs act, closing each message box that it shows, and returns how many it showed.
+    ''' </summary>
+    Public Function Messages(ByVal act As Action) As Integer
+        Dim shown As Integer = 0
+        Using answer As New Timer With {.Interval = 100, .Enabled = True}
+            AddHandler answer.Tick, Sub()
+                                        For Each box As Form In Application.OpenForms.Cast(Of Form).Where(Function(form) form.GetType().Name = "MessageBoxForm").ToList()
+                                            shown += 1
+                                            box.Close()
+                                        Next
+                                    End Sub
+            act()
+        End Using
+        Return shown
+    End Function
+
     Public Function Row(ByVal printer As String, ByVal client As Integer, ByVal copies As String, ByVal page As String, ByVal pag As Integer) As db_stampe
         Return New db_stampe With {.Nome_Stampante = printer, .Id_Cliente = client, .Stampa_Copie = copies, .Stampa_byte = page,
                                    .Stampa_pag = pag, .Stampa_Stato = "A", .Stampa_Data = "20261218093015", .Nometxt = "mario"}
