@@ -44,9 +44,10 @@ Public Class sub_db
                     res_Add = CInt(leCommand.ExecuteScalar)
                 End If
 
-                If chiusura = True Then ogg_ole.Close()
             Catch myException As System.Exception
                 MsgBox(myException.Message)
+            Finally
+                If chiusura = True Then ogg_ole.Close()
             End Try
             Rec_Add = res_Add
         Catch myException2 As System.Exception
