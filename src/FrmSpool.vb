@@ -221,8 +221,9 @@ Public Class FrmSpool
                     ' LANDSCAPE
             End Select
             Dim Immagine As Image
-            Dim Sa As Single = CDbl(TextBox1.Text) * -1
-            Dim Sb As Single = CDbl(TextBox2.Text) * -1
+            ' The margins are read with a decimal point whatever the regional settings.
+            Dim Sa As Single = Val(TextBox1.Text) * -1
+            Dim Sb As Single = Val(TextBox2.Text) * -1
             Immagine = New Bitmap(var.Stampa_Testo)
             e.Graphics.DrawImage(Immagine, Sa, Sb, 210, 297)
             ' One page per Print call, matching the per-page loop in the tick handler.

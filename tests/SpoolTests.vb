@@ -82,11 +82,13 @@ Public Class SpoolTests
     End Sub
 
     <Fact>
-    Public Sub PrintPage_DrawsImage210x297mm_ShiftedByMargins()
+    Public Sub PrintPage_DrawsImage210x297mm_ShiftedByMargins_UnderItalianSettings()
         Dim spool As New FrmSpool
         spool.var.Stampa_Testo = Page(Color.Red)
         spool.TextBox1.Text = "10"
-        spool.TextBox2.Text = "20"
+        ' TextBox2 keeps its 0.5, read with a decimal point though the settings use a comma.
+        Dim settings As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("it-IT")
         ' At 25.4 dpi one pixel is one millimetre.
         Using sheet As New Bitmap(300, 400)
             sheet.SetResolution(25.4, 25.4)
@@ -96,10 +98,11 @@ Public Class SpoolTests
                 Assert.False(args.HasMorePages)
             End Using
             Assert.Equal(Color.Red.ToArgb(), sheet.GetPixel(1, 1).ToArgb())
-            Assert.Equal(Color.Red.ToArgb(), sheet.GetPixel(197, 274).ToArgb())
+            Assert.Equal(Color.Red.ToArgb(), sheet.GetPixel(197, 295).ToArgb())
             Assert.Equal(0, sheet.GetPixel(203, 150).A)
-            Assert.Equal(0, sheet.GetPixel(100, 280).A)
+            Assert.Equal(0, sheet.GetPixel(100, 298).A)
         End Using
+        Threading.Thread.CurrentThread.CurrentCulture = settings
         spool.Dispose()
     End Sub
 
