@@ -121,29 +121,34 @@ Public Class FrmSpool
             End If
         Next
         If Pid <> -1 Then
-            ' Copies form the outer loop, so each copy is a full ordered pass over the pages; with
-            ' Pcopie 0 nothing prints but the rows are still marked C below.
-            For j = 1 To Pcopie
-                For y = 0 To LByte.Count - 1
-                    ' Must be assigned before Print, because the PrintPage handler reads this
-                    ' value to draw the page.
-                    var.Stampa_Testo = LByte.Item(y)
-                    'stampa
-                    pDoc.PrinterSettings.PrinterName = PNomeS
-                    pDoc.DocumentName = "stampa_nav"
-                    ' Each page is its own Print call, producing one single-page spooler document
-                    ' per page per copy.
-                    pDoc.Print()
+            Try
+                ' Copies form the outer loop, so each copy is a full ordered pass over the pages; with
+                ' Pcopie 0 nothing prints but the rows are still marked C below.
+                For j = 1 To Pcopie
+                    For y = 0 To LByte.Count - 1
+                        ' Must be assigned before Print, because the PrintPage handler reads this
+                        ' value to draw the page.
+                        var.Stampa_Testo = LByte.Item(y)
+                        'stampa
+                        pDoc.PrinterSettings.PrinterName = PNomeS
+                        pDoc.DocumentName = "stampa_nav"
+                        ' Each page is its own Print call, producing one single-page spooler document
+                        ' per page per copy.
+                        pDoc.Print()
+                    Next
                 Next
-            Next
-            ' Every id from the first to the last id of the batch, inclusive, is loaded, set to
-            ' state C and saved, which keeps those rows out of later queries.
-            For x = Pid To PId2
-                Stampa.Id = x
-                Stampa.Rec_Find(var.Db_Stampe, MyConn)
-                Stampa.Stampa_Stato = "C"
-                Stampa.Rec_Mod(var.Db_Stampe, MyConn)
-            Next
+                ' Every id from the first to the last id of the batch, inclusive, is loaded, set to
+                ' state C and saved, which keeps those rows out of later queries.
+                For x = Pid To PId2
+                    Stampa.Id = x
+                    Stampa.Rec_Find(var.Db_Stampe, MyConn)
+                    Stampa.Stampa_Stato = "C"
+                    Stampa.Rec_Mod(var.Db_Stampe, MyConn)
+                Next
+            Catch ex As Exception
+                ' A page image that cannot be read or a printer that cannot be had ends the batch
+                ' here: its rows stay pending, in the list, and are tried again at the next tick.
+            End Try
         End If
         MyConn.Close()
         '---------
@@ -206,8 +211,8 @@ Public Class FrmSpool
     End Function
     ''' <summary>
     ''' Draws the staged image stretched to 210 x 297 mm; the two text boxes give margins that are
-    ''' negated, so the default 0.5 puts the image at (-0.5, -0.5) mm. Any exception ends the
-    ''' handler without drawing.
+    ''' negated, so the default 0.5 puts the image at (-0.5, -0.5) mm. Any exception is passed on to
+    ''' Print, so nothing is spooled for that page and the tick leaves its rows pending.
     ''' </summary>
     Private Sub pDoc_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles pDoc.PrintPage
         Dim Dimg As Boolean = True
@@ -229,6 +234,7 @@ Public Class FrmSpool
             ' One page per Print call, matching the per-page loop in the tick handler.
             e.HasMorePages = False
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 

@@ -63,11 +63,14 @@ Public Class SpoolTests
             Dim conn As String = spool.var.Db_Stampe
             Dim rows As Integer() = {Row("PDF", 1, "2", Page(Color.Red), 0).Rec_Add(conn, True, Nothing),
                                      Row("PDF", 1, "2", Page(Color.Blue), 1).Rec_Add(conn, True, Nothing),
-                                     Row("PDF", 2, "2", Page(Color.Red), 0).Rec_Add(conn, True, Nothing),
+                                     Row("PDF", 2, "2", Folder & "/missing.png", 0).Rec_Add(conn, True, Nothing),
                                      Row("PDF", 1, "2", Page(Color.Red), 0).Rec_Add(conn, True, Nothing)}
 
             Tick(spool)
 
+            Assert.Equal({"C", "C", "A", "A"}, rows.Select(Function(id) New db_stampe(conn, id, Nothing).Stampa_Stato))
+            ' The next batch's page image can't be read: nothing prints and its row stays pending.
+            Tick(spool)
             Assert.Equal({"C", "C", "A", "A"}, rows.Select(Function(id) New db_stampe(conn, id, Nothing).Stampa_Stato))
             Dim waited As Integer = 0
             Do Until QueueEmpty() OrElse waited > 600
