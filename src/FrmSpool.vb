@@ -26,8 +26,9 @@ Public Class FrmSpool
         If System.IO.File.Exists(Application.StartupPath & "\tempo_stampa.inav") = True Then
             Dim myPathFile As System.IO.StreamReader = System.IO.File.OpenText(Application.StartupPath & "\tempo_stampa.inav")
             ' Only the first line of tempo_stampa.inav is read as the interval in milliseconds;
-            ' without the file the designer value of 8000 stays.
-            Me.Tim_Spool.Interval = Val(myPathFile.ReadLine())
+            ' without the file, or without a number above 0 there, the designer value of 8000 stays.
+            Dim Tempo As Double = Val(myPathFile.ReadLine())
+            If Tempo > 0 Then Me.Tim_Spool.Interval = Tempo
             myPathFile.Close()
         End If
         If System.IO.File.Exists(Application.StartupPath & "\pathdb.inav") = True Then
@@ -231,6 +232,7 @@ Public Class FrmSpool
             Dim Sb As Single = Val(TextBox2.Text) * -1
             Immagine = New Bitmap(var.Stampa_Testo)
             e.Graphics.DrawImage(Immagine, Sa, Sb, 210, 297)
+            Immagine.Dispose()
             ' One page per Print call, matching the per-page loop in the tick handler.
             e.HasMorePages = False
         Catch ex As Exception
