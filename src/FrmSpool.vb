@@ -63,29 +63,27 @@ Public Class FrmSpool
         ' One connection is opened per tick and shared by both queries and every record update
         ' until it is closed at the end.
         MyConn.Open()
-        Dim x, 
-        y As Integer
+        Dim x, y As Integer
         Dim j As Integer
         Dim Stampa As New db_stampe
-        Dim Dies As New DataSet
+        Dim DLista As New DataSet
         Dim Dbytes As New DataSet
-        Dim Dcodice As New DataSet
         Dim LByte As New ArrayList()
         ' Newest-first query that only refreshes the on-screen list; the stampa_pag=0 filter
         ' applies to the display and not to printing.
-        sub_db.Ricerca(var.Db_Stampe, Dies, "SELECT * FROM db_stampe WHERE stampa_stato='A' AND stampa_pag=0 ORDER BY id desc", MyConn)
+        sub_db.Ricerca(var.Db_Stampe, DLista, "SELECT * FROM db_stampe WHERE stampa_stato='A' AND stampa_pag=0 ORDER BY id desc", MyConn)
         Me.Lista.Items.Clear()
-        For i As Integer = 0 To Dies.Tables(0).Rows.Count - 1
+        For i As Integer = 0 To DLista.Tables(0).Rows.Count - 1
             Dim item1 As New ListViewItem
-            item1.Tag = Dies.Tables(0).Rows(i).Item("id")
-            item1.Text = Dies.Tables(0).Rows(i).Item("id")
-            item1.SubItems.Add(Dies.Tables(0).Rows(i).Item("Nome_Stampante"))
-            item1.SubItems.Add(Dies.Tables(0).Rows(i).Item("nometxt"))
+            item1.Tag = DLista.Tables(0).Rows(i).Item("id")
+            item1.Text = DLista.Tables(0).Rows(i).Item("id")
+            item1.SubItems.Add(DLista.Tables(0).Rows(i).Item("Nome_Stampante"))
+            item1.SubItems.Add(DLista.Tables(0).Rows(i).Item("nometxt"))
             ' Reads stampa_data as a digit string laid out year, month, day, hour, minute, second
             ' (4+2+2+2+2+2 characters) and reorders it to dd/mm/yyyy - hh:mm:ss; Mid is 1-based
             ' and returns shorter pieces instead of failing on a short value.
-            item1.SubItems.Add(Mid(Dies.Tables(0).Rows(i).Item("stampa_data"), 7, 2) & "/" & Mid(Dies.Tables(0).Rows(i).Item("stampa_data"), 5, 2) & "/" & Mid(Dies.Tables(0).Rows(i).Item("stampa_data"), 1, 4) & " - " & Mid(Dies.Tables(0).Rows(i).Item("stampa_data"), 9, 2) & ":" & Mid(Dies.Tables(0).Rows(i).Item("stampa_data"), 11, 2) & ":" & Mid(Dies.Tables(0).Rows(i).Item("stampa_data"), 13, 2))
-            item1.SubItems.Add(Dies.Tables(0).Rows(i).Item("stampa_copie"))
+            item1.SubItems.Add(Mid(DLista.Tables(0).Rows(i).Item("stampa_data"), 7, 2) & "/" & Mid(DLista.Tables(0).Rows(i).Item("stampa_data"), 5, 2) & "/" & Mid(DLista.Tables(0).Rows(i).Item("stampa_data"), 1, 4) & " - " & Mid(DLista.Tables(0).Rows(i).Item("stampa_data"), 9, 2) & ":" & Mid(DLista.Tables(0).Rows(i).Item("stampa_data"), 11, 2) & ":" & Mid(DLista.Tables(0).Rows(i).Item("stampa_data"), 13, 2))
+            item1.SubItems.Add(DLista.Tables(0).Rows(i).Item("stampa_copie"))
             Me.Lista.Items.Add(item1)
         Next
         ' Printing uses its own query in ascending id order, covering every pending row regardless
@@ -154,12 +152,10 @@ Public Class FrmSpool
         MyConn.Close()
         '---------
         'Controllo esistenza processo VelriTec
-        Dim AProcess As System.Diagnostics.Process
         ' If no process named VelriTec is found, or enumerating processes throws, End terminates
         ' the application immediately.
         Dim NessunProcessoVelriTec As Boolean = True
         Try
-            AProcess = New System.Diagnostics.Process()
             Dim APs() As System.Diagnostics.Process
             APs = System.Diagnostics.Process.GetProcesses()
             Dim i As Integer
@@ -216,22 +212,21 @@ Public Class FrmSpool
     ''' Print, so nothing is spooled for that page and the tick leaves its rows pending.
     ''' </summary>
     Private Sub pDoc_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles pDoc.PrintPage
-        Dim Dimg As Boolean = True
         Try
             e.Graphics.PageUnit = GraphicsUnit.Millimeter
             Select Case e.PageSettings.Landscape
                 Case False
                     ' PORTRAIT
 
-                Case Dimg
+                Case True
                     ' LANDSCAPE
             End Select
             Dim Immagine As Image
             ' The margins are read with a decimal point whatever the regional settings.
-            Dim Sa As Single = Val(TextBox1.Text) * -1
-            Dim Sb As Single = Val(TextBox2.Text) * -1
+            Dim MargineX As Single = Val(TextBox1.Text) * -1
+            Dim MargineY As Single = Val(TextBox2.Text) * -1
             Immagine = New Bitmap(var.Stampa_Testo)
-            e.Graphics.DrawImage(Immagine, Sa, Sb, 210, 297)
+            e.Graphics.DrawImage(Immagine, MargineX, MargineY, 210, 297)
             Immagine.Dispose()
             ' One page per Print call, matching the per-page loop in the tick handler.
             e.HasMorePages = False
