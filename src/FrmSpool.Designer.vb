@@ -31,9 +31,9 @@ Partial Class FrmSpool
         Me.C_Menu = New System.Windows.Forms.ContextMenu
         Me.C_Menu_Visualizza = New System.Windows.Forms.MenuItem
         Me.C_Menu_Info = New System.Windows.Forms.MenuItem
-        Me.TextBox1 = New System.Windows.Forms.TextBox
-        Me.TextBox2 = New System.Windows.Forms.TextBox
-        Me.MenuItem1 = New System.Windows.Forms.MenuItem
+        Me.T_Margine_X = New System.Windows.Forms.TextBox
+        Me.T_Margine_Y = New System.Windows.Forms.TextBox
+        Me.C_Menu_Chiudi = New System.Windows.Forms.MenuItem
         Me.SuspendLayout()
         '
         'Tim_Spool
@@ -86,7 +86,7 @@ Partial Class FrmSpool
         '
         'C_Menu
         '
-        Me.C_Menu.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.C_Menu_Visualizza, Me.C_Menu_Info, Me.MenuItem1})
+        Me.C_Menu.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.C_Menu_Visualizza, Me.C_Menu_Info, Me.C_Menu_Chiudi})
         '
         'C_Menu_Visualizza
         '
@@ -98,31 +98,31 @@ Partial Class FrmSpool
         Me.C_Menu_Info.Index = 1
         Me.C_Menu_Info.Text = "Info"
         '
-        'TextBox1
+        'T_Margine_X
         '
-        Me.TextBox1.Location = New System.Drawing.Point(336, 368)
-        Me.TextBox1.Name = "TextBox1"
-        Me.TextBox1.TabIndex = 1
-        Me.TextBox1.Text = "0.5"
+        Me.T_Margine_X.Location = New System.Drawing.Point(336, 368)
+        Me.T_Margine_X.Name = "T_Margine_X"
+        Me.T_Margine_X.TabIndex = 1
+        Me.T_Margine_X.Text = "0.5"
         '
-        'TextBox2
+        'T_Margine_Y
         '
-        Me.TextBox2.Location = New System.Drawing.Point(448, 368)
-        Me.TextBox2.Name = "TextBox2"
-        Me.TextBox2.TabIndex = 2
-        Me.TextBox2.Text = "0.5"
+        Me.T_Margine_Y.Location = New System.Drawing.Point(448, 368)
+        Me.T_Margine_Y.Name = "T_Margine_Y"
+        Me.T_Margine_Y.TabIndex = 2
+        Me.T_Margine_Y.Text = "0.5"
         '
-        'MenuItem1
+        'C_Menu_Chiudi
         '
-        Me.MenuItem1.Index = 2
-        Me.MenuItem1.Text = "Chiudi"
+        Me.C_Menu_Chiudi.Index = 2
+        Me.C_Menu_Chiudi.Text = "Chiudi"
         '
         'FrmSpool
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(728, 341)
-        Me.Controls.Add(Me.TextBox2)
-        Me.Controls.Add(Me.TextBox1)
+        Me.Controls.Add(Me.T_Margine_Y)
+        Me.Controls.Add(Me.T_Margine_X)
         Me.Controls.Add(Me.Lista)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MaximizeBox = False
@@ -147,9 +147,9 @@ Partial Class FrmSpool
     Friend WithEvents C_Menu As System.Windows.Forms.ContextMenu
     Friend WithEvents C_Menu_Visualizza As System.Windows.Forms.MenuItem
     Friend WithEvents C_Menu_Info As System.Windows.Forms.MenuItem
-    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
-    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
-    Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
+    Friend WithEvents T_Margine_X As System.Windows.Forms.TextBox
+    Friend WithEvents T_Margine_Y As System.Windows.Forms.TextBox
+    Friend WithEvents C_Menu_Chiudi As System.Windows.Forms.MenuItem
 
 #End Region
 

@@ -223,8 +223,8 @@ Public Class FrmSpool
             End Select
             Dim Immagine As Image
             ' The margins are read with a decimal point whatever the regional settings.
-            Dim MargineX As Single = Val(TextBox1.Text) * -1
-            Dim MargineY As Single = Val(TextBox2.Text) * -1
+            Dim MargineX As Single = Val(T_Margine_X.Text) * -1
+            Dim MargineY As Single = Val(T_Margine_Y.Text) * -1
             Immagine = New Bitmap(var.Stampa_Testo)
             e.Graphics.DrawImage(Immagine, MargineX, MargineY, 210, 297)
             Immagine.Dispose()
@@ -267,7 +267,7 @@ Public Class FrmSpool
     ''' <summary>
     ''' The Chiudi menu item ends the process outright, bypassing the cancelled Closing handler.
     ''' </summary>
-    Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
+    Private Sub C_Menu_Chiudi_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles C_Menu_Chiudi.Click
         ' As in the tick, the tray icon is removed before the end.
         NotifyIcon1.Dispose()
         End

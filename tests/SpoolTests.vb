@@ -88,8 +88,8 @@ Public Class SpoolTests
     Public Sub PrintPage_DrawsImage210x297mm_ShiftedByMargins_UnderItalianSettings()
         Dim spool As New FrmSpool
         spool.var.Stampa_Testo = Page(Color.Red)
-        spool.TextBox1.Text = "10"
-        ' TextBox2 keeps its 0.5, read with a decimal point though the settings use a comma.
+        spool.T_Margine_X.Text = "10"
+        ' T_Margine_Y keeps its 0.5, read with a decimal point though the settings use a comma.
         Dim settings As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("it-IT")
         ' At 25.4 dpi one pixel is one millimetre.

@@ -106,7 +106,7 @@ End Module
 Module ChildProgram
     Function Main() As Integer
         Dim spool As New FrmSpool
-        spool.MenuItem1.PerformClick()
+        spool.C_Menu_Chiudi.PerformClick()
         Return 3
     End Function
 End Module
