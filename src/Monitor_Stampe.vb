@@ -1,6 +1,6 @@
 Imports System.Data.OleDb
 Imports System.Collections
-Imports System.data.SqlClient
+Imports System.Data.SqlClient
 
 ''' <summary>
 ''' Shared helpers that turn field descriptors into column definitions, create the Access file and
@@ -63,7 +63,7 @@ Public Class Funz_Db
             ElseIf tx = "nv" Then
                 ' Example: "nva 5   Stampa_Stato" takes "5  ", which CDbl reads as 5, giving
                 ' "Stampa_Stato NVARCHAR(5) NULL".
-                cmd.Append(Mid(campi(i), 9) & " NVARCHAR(" & 0 + CDbl(Mid(campi(i), 5, 3)) & ") NULL")
+                cmd.Append(Mid(campi(i), 9) & " NVARCHAR(" & CDbl(Mid(campi(i), 5, 3)) & ") NULL")
             ElseIf tx = "nt" Then
                 ' "ntx" descriptors start with "nt", so Stampa_Byte becomes NTEXT.
                 cmd.Append(Mid(campi(i), 9) & " NTEXT NULL")
@@ -133,7 +133,7 @@ Public Class Funz_Db
             End Try
             ' Runs for freshly created tables too, where every column already exists and nothing
             ' is added.
-            Tabella_Oledb_CheckCampi(Nomi(i), strutt_tab, campi(i), ogg_mdb)
+            Tabella_OleDb_CheckCampi(Nomi(i), strutt_tab, campi(i), ogg_mdb)
         Next
         ogg_mdb.Close()
     End Sub
@@ -152,7 +152,7 @@ Public Class Funz_Db
     ''' Compares the live column names with the descriptor names, ignoring case, and adds each
     ''' absent column using its definition cut out of the structure string.
     ''' </summary>
-    Private Shared Sub Tabella_Oledb_CheckCampi(ByVal tabella As String, ByVal struttura As String, ByVal campi As ArrayList, ByVal ogg_mdb As OleDbConnection)
+    Private Shared Sub Tabella_OleDb_CheckCampi(ByVal tabella As String, ByVal struttura As String, ByVal campi As ArrayList, ByVal ogg_mdb As OleDbConnection)
         Dim ogg_dt_adapt As New OleDbDataAdapter("SELECT * FROM " & tabella, ogg_mdb)
         Dim ogg_cmd_bl As New OleDbCommandBuilder(ogg_dt_adapt)
         Dim ogg_ds As New DataSet
@@ -164,7 +164,7 @@ Public Class Funz_Db
         For i = 0 To campi.Count - 1
             trovato = False
             For x = 0 To ogg_ds.Tables(0).Columns.Count - 1
-                If LCase(ogg_ds.Tables(0).Columns(x).Caption).ToString = LCase(Mid(campi(i), 9)) Then
+                If LCase(ogg_ds.Tables(0).Columns(x).Caption) = LCase(Mid(campi(i), 9)) Then
                     trovato = True
                     Exit For
                 End If
@@ -185,8 +185,7 @@ Public Class Funz_Db
     ''' Returns an already opened connection typed as Object, and the caller has to close it.
     ''' </summary>
     Public Shared Function Apri_Connessione(ByVal conn As String)
-        Dim conn_nuova As OleDb.OleDbConnection = Nothing
-        conn_nuova = New OleDb.OleDbConnection(conn)
+        Dim conn_nuova As New OleDb.OleDbConnection(conn)
         conn_nuova.Open()
         Return conn_nuova
     End Function

@@ -1,10 +1,10 @@
 Option Strict Off
 Option Explicit On 
-Imports System.data.oledb
+Imports System.Data.OleDb
 Imports System.Text
 Public Class sub_db
 
-    Public Shared Function Rec_Add(ByVal conn As String, ByVal Campi As ArrayList, ByVal Valori As ArrayList, ByVal tabella As String, ByVal risposta As Boolean, ByVal ogg_ole As oledbconnection) As Integer
+    Public Shared Function Rec_Add(ByVal conn As String, ByVal Campi As ArrayList, ByVal Valori As ArrayList, ByVal tabella As String, ByVal risposta As Boolean, ByVal ogg_ole As OleDbConnection) As Integer
         Try
             Dim res_Add, i As Integer
             Dim chiusura As Boolean = False
@@ -40,7 +40,7 @@ Public Class sub_db
             Try
                 scrivilo.ExecuteNonQuery()
                 If risposta = True Then
-                    leCommand = New oledbcommand("SELECT @@IDENTITY", ogg_ole)
+                    leCommand = New OleDbCommand("SELECT @@IDENTITY", ogg_ole)
                     res_Add = CInt(leCommand.ExecuteScalar)
                 End If
 
@@ -54,7 +54,7 @@ Public Class sub_db
             MsgBox("Errore - RecAdd, premere ok, segnalare anomalie")
         End Try
     End Function
-    Public Shared Sub Rec_Mod_funz_html(ByVal conn As String, ByVal Campi As ArrayList, ByVal Valori As ArrayList, ByVal tabella As String, ByVal id As Integer, ByVal ogg_ole As OleDbconnection, ByVal query As String)
+    Public Shared Sub Rec_Mod_funz_html(ByVal conn As String, ByVal Campi As ArrayList, ByVal Valori As ArrayList, ByVal tabella As String, ByVal id As Integer, ByVal ogg_ole As OleDbConnection, ByVal query As String)
         Try
             Dim chiusura As Boolean = False
             Dim scrivilo As OleDbCommand
@@ -77,7 +77,7 @@ Public Class sub_db
 
         End Try
     End Sub
-    Public Shared Sub Rec_Mod(ByVal conn As String, ByVal Campi As ArrayList, ByVal Valori As ArrayList, ByVal tabella As String, ByVal id As Integer, ByVal ogg_ole As OleDbconnection)
+    Public Shared Sub Rec_Mod(ByVal conn As String, ByVal Campi As ArrayList, ByVal Valori As ArrayList, ByVal tabella As String, ByVal id As Integer, ByVal ogg_ole As OleDbConnection)
         Dim chiusura As Boolean = False
         Try
             Dim i As Integer
@@ -93,7 +93,7 @@ Public Class sub_db
                 ';Fill the DataSet.
                 Dim ds As New DataSet
                 Dim adapter As New OleDbDataAdapter("SELECT * FROM " & tabella & " WHERE id = " & id, ogg_ole)
-                Dim builder As New OleDbcommandBuilder(adapter)
+                Dim builder As New OleDbCommandBuilder(adapter)
                 adapter.Fill(ds, tabella)
                 If ds.Tables(0).Rows.Count > 0 Then
                     For i = 0 To Campi.Count - 1
@@ -123,20 +123,20 @@ Public Class sub_db
             MsgBox("Errore - Rec_Mod, premere ok, segnalare anomalie")
         End Try
     End Sub
-    Public Shared Function Rec_Find(ByVal conn As String, ByVal Campi As ArrayList, ByVal tabella As String, ByVal id As Integer, ByVal ogg_ole As OleDbconnection) As ArrayList
+    Public Shared Function Rec_Find(ByVal conn As String, ByVal Campi As ArrayList, ByVal tabella As String, ByVal id As Integer, ByVal ogg_ole As OleDbConnection) As ArrayList
         Dim chiusura As Boolean = False
         Dim leggi As OleDbDataReader = Nothing
         Try
             Dim i As Integer
 
             Dim risultato As New ArrayList
-            Dim leggilo As OleDBCommand
+            Dim leggilo As OleDbCommand
             If IsNothing(ogg_ole) Then
                 ogg_ole = New OleDbConnection(conn)
                 ogg_ole.Open()
                 chiusura = True
             End If
-            leggilo = New OleDBCommand("SELECT * FROM " & tabella & " WHERE id = " & id, ogg_ole)
+            leggilo = New OleDbCommand("SELECT * FROM " & tabella & " WHERE id = " & id, ogg_ole)
             leggi = leggilo.ExecuteReader(CommandBehavior.SingleResult)
             'LEGGE QUEL RECORD E PIAZZA I DATI NELL'ARRAY DI RITORNO
             If leggi.Read Then
@@ -155,19 +155,19 @@ Public Class sub_db
             Rec_Find = New ArrayList
         End Try
     End Function
-    Public Shared Function Rec_FindFirst(ByVal conn As String, ByVal Campi As ArrayList, ByVal tabella As String, ByVal filtro As String, ByVal ogg_ole As OleDbconnection) As ArrayList
+    Public Shared Function Rec_FindFirst(ByVal conn As String, ByVal Campi As ArrayList, ByVal tabella As String, ByVal filtro As String, ByVal ogg_ole As OleDbConnection) As ArrayList
         Dim chiusura As Boolean = False
         Dim leggi As OleDbDataReader = Nothing
         Try
             Dim i As Integer
             Dim risultato As New ArrayList
-            Dim leggilo As OleDBCommand
+            Dim leggilo As OleDbCommand
             If IsNothing(ogg_ole) Then
                 ogg_ole = New OleDbConnection(conn)
                 ogg_ole.Open()
                 chiusura = True
             End If
-            leggilo = New oledbcommand("SELECT * FROM " & tabella & " " & filtro, ogg_ole)
+            leggilo = New OleDbCommand("SELECT * FROM " & tabella & " " & filtro, ogg_ole)
             leggi = leggilo.ExecuteReader(CommandBehavior.SingleResult)
             'LEGGE QUEL RECORD E PIAZZA I DATI NELL'ARRAY DI RITORNO
             If leggi.Read Then
@@ -186,7 +186,7 @@ Public Class sub_db
             Rec_FindFirst = New ArrayList
         End Try
     End Function
-    Public Shared Sub Rec_Delete(ByVal conn As String, ByVal tabella As String, ByVal id As Integer, ByVal ogg_ole As OleDbconnection)
+    Public Shared Sub Rec_Delete(ByVal conn As String, ByVal tabella As String, ByVal id As Integer, ByVal ogg_ole As OleDbConnection)
         Try
             Dim chiusura As Boolean = False
             If IsNothing(ogg_ole) Then
@@ -211,7 +211,7 @@ Public Class sub_db
             MsgBox("Rec Delete, premere ok, segnalare anomalie")
         End Try
     End Sub
-    Public Shared Function Rec_Num(ByVal conn As String, ByVal tabella As String, ByVal filtro As String, ByVal ogg_ole As OleDbconnection) As Integer
+    Public Shared Function Rec_Num(ByVal conn As String, ByVal tabella As String, ByVal filtro As String, ByVal ogg_ole As OleDbConnection) As Integer
         Try
             Dim result As Integer = 0
             Dim chiusura As Boolean = False
@@ -223,7 +223,7 @@ Public Class sub_db
             ';Fill the DataSet.
             Dim ds As New DataSet
             Dim adapter As New OleDbDataAdapter("SELECT * FROM " & tabella & " " & filtro, ogg_ole)
-            Dim builder As New OleDbcommandBuilder(adapter)
+            Dim builder As New OleDbCommandBuilder(adapter)
 
             adapter.Fill(ds)
             result = ds.Tables(0).Rows.Count
@@ -233,7 +233,7 @@ Public Class sub_db
             MsgBox("Rec Num, premere ok, segnalare anomalie")
         End Try
     End Function
-    Public Shared Function Rec_Array(ByVal conn As String, ByVal tabella As String, ByVal Filtro As String, ByVal ogg_ole As OleDbconnection) As Array
+    Public Shared Function Rec_Array(ByVal conn As String, ByVal tabella As String, ByVal Filtro As String, ByVal ogg_ole As OleDbConnection) As Array
         Try
             Dim result As String = ""
             Dim chiusura As Boolean = False
@@ -257,7 +257,7 @@ Public Class sub_db
         End Try
     End Function
 
-    Public Shared Sub Ricerca(ByVal conn As String, ByVal ds As DataSet, ByVal where As String, ByVal ogg_ole As OleDbconnection)
+    Public Shared Sub Ricerca(ByVal conn As String, ByVal ds As DataSet, ByVal where As String, ByVal ogg_ole As OleDbConnection)
         Try
             Dim chiusura As Boolean = False
             If IsNothing(ogg_ole) Then
